@@ -566,7 +566,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
         Dim table = Me.GetDatabaseFileAll(DataBaseName)
         For i = 0 To table.Rows.Count - 1
             If table.Rows(i)("physical_name").ToString().ToLower() = MdforLogFilePath.Trim().ToLower() Then
-                Sql &= String.Format(vbTab & "MODIFY FILE (NAME = N'{0}', MAXSIZE = {2})", QuoteLiteral(DataBaseName), table.Rows(i)("name"), strMb) & vbCrLf
+                Sql &= String.Format(vbTab & "MODIFY FILE (NAME = N'{1}', MAXSIZE = {2})", QuoteLiteral(DataBaseName), QuoteLiteral(table.Rows(i)("name")), strMb) & vbCrLf
                 Exit For
             End If
         Next
@@ -594,7 +594,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
         Dim table = Me.GetDatabaseFileAll(DataBaseName)
         For i = 0 To table.Rows.Count - 1
             If table.Rows(i)("physical_name").ToString().ToLower() = MdforLogFilePath.Trim().ToLower() Then
-                Sql &= String.Format(vbTab & "MODIFY FILE (NAME = N'{0}', FILEGROWTH = {2}MB )", QuoteLiteral(DataBaseName), table.Rows(i)("name"), MFileMaxSize_MB.ToString) & vbCrLf
+                Sql &= String.Format(vbTab & "MODIFY FILE (NAME = N'{1}', FILEGROWTH = {2}MB )", QuoteLiteral(DataBaseName), QuoteLiteral(table.Rows(i)("name")), MFileMaxSize_MB.ToString) & vbCrLf
                 Exit For
             End If
         Next
@@ -700,10 +700,10 @@ SqlServerName, DatabaseName, UserName, UserPassword)
         For i = 0 To table.Rows.Count - 1
             If table.Rows(i)("type") = 0 Then
                 ''mdf文件
-                Sql &= String.Format(vbTab & "MODIFY FILE (NAME = N'{0}', MAXSIZE = {2})", QuoteLiteral(DataBaseName), table.Rows(i)("name"), strMdfMb) & vbCrLf
+                Sql &= String.Format(vbTab & "MODIFY FILE (NAME = N'{1}', MAXSIZE = {2})", QuoteLiteral(DataBaseName), QuoteLiteral(table.Rows(i)("name")), strMdfMb) & vbCrLf
             Else
                 '''log文件
-                Sql &= String.Format(vbTab & "MODIFY FILE (NAME = N'{0}', MAXSIZE = {2})", QuoteLiteral(DataBaseName), table.Rows(i)("name"), strLogMb) & vbCrLf
+                Sql &= String.Format(vbTab & "MODIFY FILE (NAME = N'{1}', MAXSIZE = {2})", QuoteLiteral(DataBaseName), QuoteLiteral(table.Rows(i)("name")), strLogMb) & vbCrLf
             End If
         Next
 
@@ -751,10 +751,10 @@ SqlServerName, DatabaseName, UserName, UserPassword)
         For i = 0 To table.Rows.Count - 1
             If table.Rows(i)("type") = 0 Then
                 ''mdf文件
-                Sql &= String.Format(vbTab & "MODIFY FILE (NAME = N'{0}', FILEGROWTH = {2}  )", QuoteLiteral(DataBaseName), table.Rows(i)("name"), strMdfMb) & vbCrLf
+                Sql &= String.Format(vbTab & "MODIFY FILE (NAME = N'{1}', FILEGROWTH = {2}  )", QuoteLiteral(DataBaseName), QuoteLiteral(table.Rows(i)("name")), strMdfMb) & vbCrLf
             Else
                 '''log文件
-                Sql &= String.Format(vbTab & "MODIFY FILE (NAME = N'{0}', FILEGROWTH = {2}  )", QuoteLiteral(DataBaseName), table.Rows(i)("name"), strLogMb) & vbCrLf
+                Sql &= String.Format(vbTab & "MODIFY FILE (NAME = N'{1}', FILEGROWTH = {2}  )", QuoteLiteral(DataBaseName), QuoteLiteral(table.Rows(i)("name")), strLogMb) & vbCrLf
             End If
         Next
 
