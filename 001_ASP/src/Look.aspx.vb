@@ -17,7 +17,7 @@ Partial Public Class Look
         ShowData(Vsql)
     End Sub
     Private Sub ShowData(Optional Sqlcmd As String = "")
-        Me.SqlDataSource1.ConnectionString = Alrino.Web.WebConfig.GetSqlConnString()("dbmain")
+        Me.SqlDataSource1.ConnectionString = Alrino.Web.WebConfig.GetSqlConnString()("ConnectionString")
         ' A blank command leaves the previously set SelectCommand in place.
         If Not (String.IsNullOrWhiteSpace(Sqlcmd)) Then
             Me.SqlDataSource1.SelectCommand = Sqlcmd
