@@ -10,19 +10,10 @@ Imports System.Xml
 ''' </summary>
 Public Class SiteTests
     Const RememberCookie As String = "44722a070b654376e6aec95f09941f8c001877028f45ae5a499ae813e95de435"
-    Shared ReadOnly SiteDir As String = FindSiteDir()
     Shared ReadOnly Site As New Uri("http://127.0.0.1:" & Setting("SITE_PORT") & "/")
     Shared ReadOnly Password As String = AppSetting("Password")
     Private ReadOnly Cookies As New CookieContainer()
     Private ReadOnly Client As New HttpClient(New HttpClientHandler With {.CookieContainer = Cookies, .AllowAutoRedirect = False}) With {.BaseAddress = Site}
-
-    Shared Function FindSiteDir() As String
-        Dim dir = New FileInfo(New Uri(GetType(SiteTests).Assembly.CodeBase).LocalPath).Directory
-        Do Until File.Exists(Path.Combine(dir.FullName, "001_ASP", "site.conf"))
-            dir = dir.Parent
-        Loop
-        Return Path.Combine(dir.FullName, "001_ASP")
-    End Function
 
     Shared Function AppSetting(key As String) As String
         Dim config As New XmlDocument()
