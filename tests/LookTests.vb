@@ -8,7 +8,7 @@ Public Class LookTests
     ''' <summary>Look as the page builder joins it: its grid field wires the handler.</summary>
     Private Class LookPage
         Inherits Look
-        Public Function Render(Table As DataTable) As String
+        Public Function RenderGrid(Table As DataTable) As String
             ASPxGridView1 = New ASPxGridView()
             ASPxGridView1.DataSource = Table
             ASPxGridView1.DataBind()
@@ -28,7 +28,7 @@ Public Class LookTests
         Table.Columns.Add("FlagUpDown", GetType(Boolean))
         Table.Rows.Add(True)
         Table.Rows.Add(False)
-        Assert.Equal({"上班", "下班"}, Cells(New LookPage().Render(Table)))
+        Assert.Equal({"上班", "下班"}, Cells(New LookPage().RenderGrid(Table)))
     End Sub
 
     <Fact>
@@ -40,7 +40,7 @@ Public Class LookTests
         Table.Rows.Add(1024)
         Table.Rows.Add(1536)
         Table.Rows.Add(2048)
-        Assert.Equal({"无记录", "无记录", "1024字节", "1.5K", "2K"}, Cells(New LookPage().Render(Table)))
+        Assert.Equal({"无记录", "无记录", "1024字节", "1.5K", "2K"}, Cells(New LookPage().RenderGrid(Table)))
     End Sub
 
     <Fact>
@@ -48,6 +48,6 @@ Public Class LookTests
         Dim Table As New DataTable()
         Table.Columns.Add("UE_EID", GetType(Date))
         Table.Rows.Add(New Date(2024, 3, 5, 17, 30, 0))
-        Assert.Equal({"2024/3/05 "}, Cells(New LookPage().Render(Table)))
+        Assert.Equal({"2024/3/05 "}, Cells(New LookPage().RenderGrid(Table)))
     End Sub
 End Class

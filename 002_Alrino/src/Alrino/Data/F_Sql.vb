@@ -1377,7 +1377,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
             End If
         Next
 
-        Me.ExecuteNonQuery("use [" & DataBaseName.Replace("]", "]]") & "]" & vbCrLf & "exec sp_adduser '" & QuoteLiteral(DataBaseInUserName) & "','" & QuoteLiteral(LoginUserName) & "'", False)  ''''指定数据库内<内的命令操作范围,区分userName不建立链接,dbo是内置在数据库内的数据库用户
+        Me.ExecuteNonQuery("use [" & DataBaseName.Replace("]", "]]") & "]" & vbCrLf & "exec sp_adduser '" & QuoteLiteral(LoginUserName) & "','" & QuoteLiteral(DataBaseInUserName) & "'", False)  ''''指定数据库内<内的命令操作范围,区分userName不建立链接,dbo是内置在数据库内的数据库用户
         For Each itemName In Me.GetDatabaseInUserName(DataBaseName)
             If itemName.ToLower() = DataBaseInUserName Then
                 Return True
