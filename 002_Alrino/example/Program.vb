@@ -6,7 +6,7 @@ Imports Alrino.Web
 ''' Uses the library as a caller would: F_Sql against the SQL Server stand-in (a made-up table with two
 ''' rows), a Serialization round trip, and IpCommon's lookup. Argument: the SQL port (default 14330).
 ''' </summary>
-Module Program
+Public Module Program
     Public Class Visit
         Public Property Page As String
         Public Property Count As Integer
