@@ -7,7 +7,7 @@ Public Class SqlTests
 
     ''' <summary>A new table with two rows, named for the test that uses it.</summary>
     Private Shared Sub NewTable(Name As String)
-        Sql.ExecuteNonQuery("if exists(select * from [sys].[tables] where name='" & Name & "') drop table " & Name)
+        Sql.ExecuteNonQuery("if exists(select * from [sys].[tables] where name=@name) drop table " & Name, {New SqlParameter("@name", Name)})
         Sql.ExecuteNonQuery("create table " & Name & "(Id int identity(1,1) primary key, Name nvarchar(50), Score int)")
         Sql.ExecuteNonQuery("insert into " & Name & "(Name, Score) values(N'甲', 1); insert into " & Name & "(Name, Score) values(N'乙', 2)")
     End Sub
