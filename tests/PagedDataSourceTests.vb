@@ -8,14 +8,12 @@ Imports DevExpress.Xpo
 Public Class PagedDataSourceTests
     <Fact>
     Public Sub ButtonsMoveAndClampThePageKeptInACookie()
-        ' What the host sets up for a site in its folder, and the cookie of an earlier visit: Mono's
-        ' Response.Cookies does not copy a new cookie into Request.Cookies, which PageCount reads.
+        ' What the host sets up for a site in its folder, on a first visit with no page cookie yet.
         AppDomain.CurrentDomain.SetData(".appPath", AppDomain.CurrentDomain.BaseDirectory)
         AppDomain.CurrentDomain.SetData(".appVPath", "/")
         Dim Context As New HttpContext(New Hosting.SimpleWorkerRequest("list.aspx", "", New StringWriter()))
         ' The host pushes the page as the request's current handler; Mono keeps that call internal.
         GetType(HttpContext).GetMethod("PushHandler", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Context, {New Page()})
-        Context.Request.Cookies.Add(New HttpCookie("list", "0"))
         HttpContext.Current = Context
         Try
             Dim Store As New Session()
@@ -31,7 +29,7 @@ Public Class PagedDataSourceTests
                             Button.CausesValidation = False
                             CType(Button, IPostBackEventHandler).RaisePostBackEvent("")
                         End Sub
-            Assert.Equal({"1/3", "10"}, {Label.Text, CStr(Items.Items.Count)})
+            Assert.Equal({"1/3", "10", "0"}, {Label.Text, CStr(Items.Items.Count), Context.Response.Cookies("list").Value})
             Click("pageinfo_nextbutton")
             Assert.Equal("2/3", Label.Text)
             Assert.Equal("1", Context.Response.Cookies("list").Value)

@@ -115,7 +115,7 @@ Public Class PagedDataSource_
         Get
             If IsNothing(HttpContext.Current.Request.Cookies(VSavePagerInfoCookName)) Then
                 HttpContext.Current.Response.Cookies(VSavePagerInfoCookName).Value = "0"
-                HttpContext.Current.Request.Cookies(VSavePagerInfoCookName).Value = "0"
+                HttpContext.Current.Request.Cookies.Set(HttpContext.Current.Response.Cookies(VSavePagerInfoCookName))
                 Return 0
             Else
                 ' The cookie text is converted to Integer implicitly, so non-numeric text throws
