@@ -1,12 +1,5 @@
 ' The stand-in's own catalog (tables in master.mdf): databases, their files, logins, database users;
 ' the sys views answered from it, and the statements that change it.
-Imports KV = System.Collections.Generic.KeyValuePair(Of String, Object)
-Imports Prm = System.Collections.Generic.Dictionary(Of String, Object)
-Imports Dict = System.Collections.Generic.Dictionary(Of String, String)
-Imports Rows = System.Collections.Generic.List(Of Object())
-Imports System.IO
-Imports System.Text.RegularExpressions
-Imports Microsoft.Data.Sqlite
 
 Class Cur ' a cursor over one statement's tokens
   Public S As List(Of Tk), I As Integer

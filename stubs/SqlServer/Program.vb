@@ -1,16 +1,6 @@
 ' Stand-in for Microsoft SQL Server for this project's tests and site: speaks the TDS protocol as far as
 ' SqlClient uses it and hands the SQL to SQLite (one SQLite file per database, a catalog in master).
 ' Start: dotnet SqlServer.dll [--port N (14330)] [--data DIR (./data)] [--sa-password P (default: any)]
-Imports KV = System.Collections.Generic.KeyValuePair(Of String, Object)
-Imports Prm = System.Collections.Generic.Dictionary(Of String, Object)
-Imports Dict = System.Collections.Generic.Dictionary(Of String, String)
-Imports Rows = System.Collections.Generic.List(Of Object())
-Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Text
-Imports System.Threading
-Imports Microsoft.Data.Sqlite
 
 Module Program
   Public ReadOnly SC As StringComparer = StringComparer.OrdinalIgnoreCase

@@ -1,11 +1,4 @@
 ' T-SQL as SqlClient callers send it: tokens, statements, translation to SQLite, execution.
-Imports KV = System.Collections.Generic.KeyValuePair(Of String, Object)
-Imports Prm = System.Collections.Generic.Dictionary(Of String, Object)
-Imports Dict = System.Collections.Generic.Dictionary(Of String, String)
-Imports Rows = System.Collections.Generic.List(Of Object())
-Imports System.IO
-Imports System.Text
-Imports Microsoft.Data.Sqlite
 
 Class Tk
   Public K As Char, T As String, W As String = "", P As Integer, Src As String ' K: w word, q quoted name, s string, n number, p @var, o operator
