@@ -32,15 +32,13 @@ Public Class LookTests
     End Sub
 
     <Fact>
-    Public Sub DateShowsEmptyBytesOrKilobytes()
+    Public Sub DateShowsEmptyOrTheDatePart()
         Dim Table As New DataTable()
         Table.Columns.Add("Date_", GetType(Object))
         Table.Rows.Add(DBNull.Value)
         Table.Rows.Add(" ")
-        Table.Rows.Add(1024)
-        Table.Rows.Add(1536)
-        Table.Rows.Add(2048)
-        Assert.Equal({"无记录", "无记录", "1024字节", "1.5K", "2K"}, Cells(New LookPage().RenderGrid(Table)))
+        Table.Rows.Add(New Date(2024, 3, 5, 8, 0, 0))
+        Assert.Equal({"无记录", "无记录", "2024/3/05 "}, Cells(New LookPage().RenderGrid(Table)))
     End Sub
 
     <Fact>

@@ -67,17 +67,12 @@ Partial Public Class Look
         End If
 
         If e.Column.FieldName = "Date_" Then
-            ' Empty values stop here, so the size formatting below never sees them.
+            ' Empty values stop here, so the date formatting below never sees them.
             If IsNothing(e.Value) OrElse String.IsNullOrWhiteSpace(e.Value.ToString) Then
                 e.DisplayText = "无记录"
                 Return
             Else
-                ' Exactly 1024 still shows as bytes; 2048 shows "2K" and 1536 shows "1.5K".
-                If e.Value > 1024 Then
-                    e.DisplayText = Math.Round(e.Value / 1024, 2).ToString & "K"
-                Else
-                    e.DisplayText = e.Value.ToString & "字节"
-                End If
+                e.DisplayText = CDate(e.Value).ToString("yyyy/M/dd ")
             End If
         End If
 

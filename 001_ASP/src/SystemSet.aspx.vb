@@ -48,7 +48,7 @@ Partial Class SystemSet
 
     Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
         Try
-            Dim fBranch As String = If(IsNothing(Me.Request("Branch")), "", Me.Request("Branch"))
+            Dim fBranch As String = If(IsNothing(Me.Session("Branch")), "", Me.Session("Branch"))
             Dim BranchDB As String = WebConfig.GetConfig("BranchDB")
 
             '增加一个判断方法，如果不是本部都禁止操作
