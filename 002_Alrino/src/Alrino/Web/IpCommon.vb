@@ -36,10 +36,11 @@ Public Class IpCommon
         ' IndexOutOfRangeException.
         Dim countryNames As String() = {"US", "US", "US", "", "", "", "", "", "", "", "", "", "", "", "", "", "AE", "", "", "", "", "", "", "", "", "", "", "SA", "", "CY", "", "", "", ""}
         For i As Integer = 0 To shengNames.Count() - 1
-            ' This is a substring test, so "US" is also found inside longer text such as "USA".
+            ' This is a substring test, so "US" is also found inside longer text such as "USA". An
+            ' empty entry would be found in every text, so it is passed over.
             ' String.IndexOf(String) compares using the current culture and is case-sensitive, so
             ' "us" does not match "US".
-            If Content.IndexOf(shengNames(i)) <> -1 Then
+            If shengNames(i) <> "" AndAlso Content.IndexOf(shengNames(i)) <> -1 Then
                 ' The first hit ends the scan, and later entries are never checked.
                 Return countryNames(i)
             End If
@@ -59,7 +60,7 @@ Public Class IpCommon
         For i As Integer = 0 To shengNames.Count() - 1
             ' Same rule as above: a culture-sensitive, case-sensitive substring test where the
             ' first match in table order wins.
-            If Content.IndexOf(shengNames(i)) <> -1 Then
+            If shengNames(i) <> "" AndAlso Content.IndexOf(shengNames(i)) <> -1 Then
                 Return countryNames(i)
             End If
         Next
