@@ -106,6 +106,7 @@ Public Class Serialization
     ''' <param name="VObject">要序列化的对象</param>
     ''' <param name="Vlist">要忽略的元素名称</param>
     ''' <returns>转换后的字符串</returns>
+    Private Shared ReadOnly IgnoreSerializers As New Dictionary(Of String, XmlSerializer)
     Public Shared Function XmlSerialization(VObject As Object, Vlist As List(Of String)) As String
         ' Ignore overrides apply to members of VObject's own type only; members with the same name
         ' on nested types are still written.
@@ -117,7 +118,16 @@ Public Class Serialization
             xaTwo.XmlElements.Add(xml)
             xa.Add(VObject.[GetType](), fi, xaTwo)
         Next
-        Dim vxmlSerialization As New XmlSerializer(VObject.[GetType](), xa) ' 序列化程序只序列化公共值
+        ' A serializer made with overrides is not cached by XmlSerializer itself, so one is kept for
+        ' each type and ignore list.
+        Dim vxmlSerialization As XmlSerializer = Nothing ' 序列化程序只序列化公共值
+        Dim vkey As String = VObject.[GetType]().AssemblyQualifiedName & "|" & String.Join("|", Vlist)
+        SyncLock IgnoreSerializers
+            If Not IgnoreSerializers.TryGetValue(vkey, vxmlSerialization) Then
+                vxmlSerialization = New XmlSerializer(VObject.[GetType](), xa)
+                IgnoreSerializers.Add(vkey, vxmlSerialization)
+            End If
+        End SyncLock
         Dim vmemoryStream As New MemoryStream() ' 内存对象
         vxmlSerialization.Serialize(vmemoryStream, VObject)
         vmemoryStream.Position = 0 ' 设置流的位置

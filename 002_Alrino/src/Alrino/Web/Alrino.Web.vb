@@ -26,13 +26,13 @@ Public Class WebConfig
     ''' </summary>
     Public Shared Function GetDevSqlConnString() As String
         ' Placeholders {0} to {3} take data source, catalog, user and password, in that order,
-        ' from the four settings below.
+        ' from the main connection string.
         Dim dic As String = "" &
             "XpoProvider=MSSqlServer;" _
             & "Provider = SQLNCLI11;" _
-            & "Data Source = {0};Integrated Security = SSPI; Initial Catalog = {1};User Id= {2};Password={3};"
-        Dim ConnectionString = String.Format(dic, GetConfig("ConnectionString"),
-                    GetConfig("ConnectionStringDeal"), GetConfig("ConnectionStringNSQ"), GetConfig("ConnectionStringDanJi"))
+            & "Data Source = {0}; Initial Catalog = {1};User Id= {2};Password={3};"
+        Dim Conn As New System.Data.SqlClient.SqlConnectionStringBuilder(GetConfig("ConnectionString"))
+        Dim ConnectionString = String.Format(dic, Conn.DataSource, Conn.InitialCatalog, Conn.UserID, Conn.Password)
         Return ConnectionString
     End Function
     ''' <summary>
