@@ -40,6 +40,10 @@ Public Class SqlCatalogTests
         Assert.True(Sql.SetDatabaseFileGrowthSize(Log, 4, Db))
         Assert.Equal({2, 4}, {Sql.GetDatabaseFileGrowthSize(Mdf, Db), Sql.GetDatabaseFileGrowthSize(Log, Db)})
         Assert.Equal(0, Sql.GetDatabaseFileGrowthSize_IsPhysical(Log, Db))
+        Assert.True(Sql.SetDatabaseFileMdfAndLogFileMaxSize(60, 90, Db))
+        Assert.Equal({60, 90}, {Sql.GetDatabaseFileMaxSize(Mdf, Db), Sql.GetDatabaseFileMaxSize(Log, Db)})
+        Assert.True(Sql.SetDatabaseFileMdfAndLogFileGrowthSize(0, 3, 0, 6, Db))
+        Assert.Equal({3, 6}, {Sql.GetDatabaseFileGrowthSize(Mdf, Db), Sql.GetDatabaseFileGrowthSize(Log, Db)})
         Assert.Throws(Of ArgumentException)(Function() Sql.GetDatabaseFileGrowthSize_IsPhysical("no such file", Db))
         Assert.True(Sql.DeleteDataBase(Db))
     End Sub
@@ -49,6 +53,7 @@ Public Class SqlCatalogTests
         Dim Names = {NewName("plain"), NewName("folder"), NewName("sized"), NewName("owned")}
         Assert.False(Sql.DatabaseIsExists(Names(0)))
         Assert.True(Sql.CreateDataBase(Names(0)))
+        Assert.Contains(Names(0), Sql.GetDataBaseOwnerUserAllDataBaseName())
         Assert.True(Sql.CreateDataBase(Names(1), Folder))
         Assert.True(Sql.CreateDataBase(Names(2), Folder, 3, 30, 1, 2, 20, 1))
         Assert.Equal({30, 2}, {Sql.GetDatabaseFileMaxSize(Sql.GetDatabaseAllMdfFile(Names(2))(0), Names(2)), Sql.GetDatabaseFileSize(Sql.GetDatabaseAllogFile(Names(2))(0), Names(2))})
@@ -91,6 +96,7 @@ Public Class SqlCatalogTests
         Assert.Subset(New HashSet(Of String)(Sql.GetDatabaseInUserName(Db)), New HashSet(Of String) From {Logins(0) & "user", Logins(1)})
         Sql.GetDatabaseIn_Isolated_UserNameAndLoginUserNameConnection(Logins(2) & "user", Logins(2), Db)
         Assert.Contains(Logins(2) & "user", Sql.GetDatabaseIn_Isolated_UserName(Db))
+        Assert.True(Sql.GetDatabaseIn_Isolated_UserNameAutoCreateLoginUserAndConnection(Logins(2) & "Contained", "pw", Db))
         Assert.True(Sql.DeleteDataBase(Db))
     End Sub
 
@@ -102,7 +108,8 @@ Public Class SqlCatalogTests
         Assert.True(Sql.CreateColumn(Table, "Amount", SqlDbType.Decimal))
         Assert.True(Sql.IsColumnExists(Table, "Amount"))
         Assert.Equal({"id", "Amount"}, Sql.GetColumnName(Table))
-        ' Without a default constraint on the table's first column, DeleteColumn declines.
+        Assert.True(Sql.DeleteColumn(Table, "Amount"))
+        Assert.Equal({"id"}, Sql.GetColumnName(Table))
         Assert.False(Sql.DeleteColumn(Table, "Amount"))
         Assert.True(Sql.DeleteTable(Table))
         Assert.False(Sql.IsTableExists(Table))
@@ -110,6 +117,23 @@ Public Class SqlCatalogTests
         Assert.True(Sql.DeleteColumn(Table, "Code"))
         Assert.Equal({"Amount"}, Sql.GetColumnName(Table))
         Assert.True(Sql.DeleteTable(Table))
+    End Sub
+
+    <Fact>
+    Public Sub DetachAndAttach()
+        Dim Db = NewName("moved")
+        Assert.True(Sql.CreateDataBase(Db, Folder))
+        Dim Mdf = Sql.GetDatabaseAllMdfFile(Db)(0), Log = Sql.GetDatabaseAllogFile(Db)(0)
+        Dim InDb As New F_Sql(SqlServer, Db, "sa", "test")
+        InDb.ExecuteNonQuery("create table Kept(Name nvarchar(20)); insert into Kept values(N'留')")
+        Assert.True(Sql.Database_DatavaseSeparation(Db))
+        Assert.False(Sql.DatabaseIsExists(Db))
+        Assert.True(Sql.Database_AttachDatavase(Db, Mdf))
+        Assert.Equal("留", InDb.ExecuteScalar("select Name from Kept"))
+        Assert.True(Sql.Database_DatavaseSeparation(Db))
+        Assert.True(Sql.Database_AttachDatavaseAndLog(Db, Mdf, Log))
+        Assert.Equal({Mdf, Log}, Sql.GetDatabaseAllFile(Db))
+        Assert.True(Sql.DeleteDataBase(Db))
     End Sub
 
     <Fact>

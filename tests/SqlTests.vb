@@ -30,7 +30,7 @@ Public Class SqlTests
 
     <Fact>
     Public Sub ErrorPaths()
-        Assert.Equal(0, Sql.ExecuteReader_Table("select * from NoSuchTable").Rows.Count)
+        Assert.Throws(Of SqlException)(Function() Sql.ExecuteReader_Table("select * from NoSuchTable"))
         Assert.Throws(Of SqlException)(Function() Sql.ExecuteNonQuery("delete from NoSuchTable"))
     End Sub
 
@@ -49,6 +49,20 @@ Public Class SqlTests
         Sql.ExecuteNonQuery("create procedure AddScore @name nvarchar(50), @score int as insert into ProcTable(Name, Score) values(@name, @score)")
         Assert.Equal(1, Sql.ExecuteProcedure("AddScore", {New SqlParameter("@name", "丁"), New SqlParameter("@score", 4)}))
         Assert.Equal(4, Sql.ExecuteScalar("select Score from ProcTable where Name = N'丁'"))
+    End Sub
+
+    ''' <summary>With a pool of one connection, a call that kept its connection open would make the next one wait and fail.</summary>
+    <Fact>
+    Public Sub CallsGiveTheirConnectionBack()
+        NewTable("pooltable")
+        Sql.ExecuteNonQuery("if exists(select * from sys.objects where name='CountPool') drop procedure CountPool")
+        Sql.ExecuteNonQuery("create procedure CountPool as select count(*) from pooltable")
+        Dim One As New F_Sql("Data Source=" & SqlServer & ";Initial Catalog=master;User ID=sa;Password=test;Max Pool Size=1;Connect Timeout=5")
+        For i = 1 To 2
+            Assert.True(One.IsTableExists("pooltable"))
+            Assert.Contains("master", One.GetAllDatabaseName())
+            One.ExecuteProcedure("CountPool", {})
+        Next
     End Sub
 
     <Fact>

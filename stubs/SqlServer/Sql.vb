@@ -326,7 +326,8 @@ Partial Class Session
     Dim n = p.Count, L = p(n - 1).T, v As String = Nothing
     If n = 1 Then
       Select Case If(p(0).K = "w"c, p(0).W, "")
-        Case "current_user", "system_user", "session_user" : Return Lit(LoginName)
+        Case "system_user" : Return Lit(LoginName)
+        Case "current_user", "session_user" : Return DbUser()
         Case "current_timestamp" : Return Func("getdate", p, 0, 0)
       End Select
       If L.ToLower().StartsWith("sys") Then v = CatView(DbName, L)
@@ -342,6 +343,11 @@ Partial Class Session
     Return SchemaOf(p(n - 3).T) & "." & Qn(L)
   End Function
 
+  ' The current database's user of this login, as CURRENT_USER gives it
+  Function DbUser() As String
+    Return "ifnull((select name from " & C & ".sys_database_principals where database_id=" & DbId(DbName) & " and sid=X'" & BitConverter.ToString(LoginSid).Replace("-", "") & "'),'guest')"
+  End Function
+
   Function Func(f As String, s As List(Of Tk), a As Integer, b As Integer) As String
     Dim ar = Args(s, a, b), x = Function(k As Integer) Tr(s, ar(k)(0), ar(k)(1))
     Select Case f
@@ -352,7 +358,8 @@ Partial Class Session
       Case "charindex" : Return "instr(" & x(1) & "," & x(0) & ")"
       Case "newid" : Return "lower(hex(randomblob(16)))"
       Case "scope_identity", "ident_current" : Return "last_insert_rowid()"
-      Case "suser_sname", "suser_name", "user_name", "current_user" : Return Lit(LoginName)
+      Case "suser_sname", "suser_name" : Return Lit(LoginName)
+      Case "user_name", "current_user" : Return DbUser()
       Case "db_id" : Return If(ar.Count = 0, CStr(DbId(DbName)), "(select database_id from " & C & ".sys_databases where name=(" & x(0) & "))")
       Case "db_name" : Return If(ar.Count = 0, Lit(DbName), "(select name from " & C & ".sys_databases where database_id=(" & x(0) & "))")
       Case "object_id" : Return "(select rowid+100000 from main.sqlite_master where type in ('table','view') and name=__on(" & x(0) & "))"

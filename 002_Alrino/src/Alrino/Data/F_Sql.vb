@@ -226,7 +226,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
             sqlis.Fill(table)
             Return table
         Catch ex As Exception
-            Return table
+            Throw
         End Try
     End Function
 
@@ -244,7 +244,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
             sqlis.Fill(MyDataSet)
             Return MyDataSet
         Catch ex As Exception
-            Return MyDataSet
+            Throw
         End Try
     End Function
 
@@ -279,16 +279,17 @@ SqlServerName, DatabaseName, UserName, UserPassword)
     ''' <remarks></remarks>
     Public Function ExecuteProcedure(SqlCommand As String, SqlParam As SqlParameter()) As Integer
 
-        Dim Connection_Sql As New SqlConnection(Me.Default_ConnectionString)
-        Connection_Sql.Open()
-        Dim ComProcedure As New SqlCommand(SqlCommand, Connection_Sql)
-        ComProcedure.CommandType = CommandType.StoredProcedure
+        Using Connection_Sql As New SqlConnection(Me.Default_ConnectionString)
+            Connection_Sql.Open()
+            Dim ComProcedure As New SqlCommand(SqlCommand, Connection_Sql)
+            ComProcedure.CommandType = CommandType.StoredProcedure
 
-        For Each ParamItem As SqlParameter In SqlParam
-            ComProcedure.Parameters.Add(ParamItem)
-        Next
+            For Each ParamItem As SqlParameter In SqlParam
+                ComProcedure.Parameters.Add(ParamItem)
+            Next
 
-        Return ComProcedure.ExecuteNonQuery()
+            Return ComProcedure.ExecuteNonQuery()
+        End Using
     End Function
 
 
@@ -694,16 +695,16 @@ SqlServerName, DatabaseName, UserName, UserPassword)
         End If
 
 
-        Dim Sql = String.Format("USE [master]" & vbCrLf & "ALTER DATABASE [{0}] " & vbCrLf, DataBaseName.Replace("]", "]]")) & vbCrLf
+        Dim Sql = "USE [master]" & vbCrLf
         Dim table = Me.GetDatabaseFileAll(DataBaseName)
         If table.Rows.Count <= 0 Then Return False
         For i = 0 To table.Rows.Count - 1
             If table.Rows(i)("type") = 0 Then
                 ''mdf文件
-                Sql &= String.Format(vbTab & "MODIFY FILE (NAME = N'{1}', MAXSIZE = {2})", QuoteLiteral(DataBaseName), QuoteLiteral(table.Rows(i)("name")), strMdfMb) & vbCrLf
+                Sql &= String.Format("ALTER DATABASE [{0}] MODIFY FILE (NAME = N'{1}', MAXSIZE = {2})", DataBaseName.Replace("]", "]]"), QuoteLiteral(table.Rows(i)("name")), strMdfMb) & vbCrLf
             Else
                 '''log文件
-                Sql &= String.Format(vbTab & "MODIFY FILE (NAME = N'{1}', MAXSIZE = {2})", QuoteLiteral(DataBaseName), QuoteLiteral(table.Rows(i)("name")), strLogMb) & vbCrLf
+                Sql &= String.Format("ALTER DATABASE [{0}] MODIFY FILE (NAME = N'{1}', MAXSIZE = {2})", DataBaseName.Replace("]", "]]"), QuoteLiteral(table.Rows(i)("name")), strLogMb) & vbCrLf
             End If
         Next
 
@@ -745,16 +746,16 @@ SqlServerName, DatabaseName, UserName, UserPassword)
         End If
 
 
-        Dim Sql = String.Format("USE [master]" & vbCrLf & "ALTER DATABASE [{0}] " & vbCrLf, DataBaseName.Replace("]", "]]")) & vbCrLf
+        Dim Sql = "USE [master]" & vbCrLf
         Dim table = Me.GetDatabaseFileAll(DataBaseName)
         If table.Rows.Count <= 0 Then Return False
         For i = 0 To table.Rows.Count - 1
             If table.Rows(i)("type") = 0 Then
                 ''mdf文件
-                Sql &= String.Format(vbTab & "MODIFY FILE (NAME = N'{1}', FILEGROWTH = {2}  )", QuoteLiteral(DataBaseName), QuoteLiteral(table.Rows(i)("name")), strMdfMb) & vbCrLf
+                Sql &= String.Format("ALTER DATABASE [{0}] MODIFY FILE (NAME = N'{1}', FILEGROWTH = {2}  )", DataBaseName.Replace("]", "]]"), QuoteLiteral(table.Rows(i)("name")), strMdfMb) & vbCrLf
             Else
                 '''log文件
-                Sql &= String.Format(vbTab & "MODIFY FILE (NAME = N'{1}', FILEGROWTH = {2}  )", QuoteLiteral(DataBaseName), QuoteLiteral(table.Rows(i)("name")), strLogMb) & vbCrLf
+                Sql &= String.Format("ALTER DATABASE [{0}] MODIFY FILE (NAME = N'{1}', FILEGROWTH = {2}  )", DataBaseName.Replace("]", "]]"), QuoteLiteral(table.Rows(i)("name")), strLogMb) & vbCrLf
             End If
         Next
 
@@ -985,6 +986,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
                 arrstr(arrstr.Count - 1) = sr("name").ToString()
 
             End While
+            sr.Close()
             Return arrstr
         End If
     End Function
@@ -1265,7 +1267,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
     ''' <remarks></remarks>
     Public Function CreateLoginUser(LoginUserName As String, LoginUserPassword As String, DefaultDatabase As String) As Boolean
         For Each itemName In Me.GetServerAllLoginUserName()
-            If itemName.ToLower() = LoginUserName Then
+            If itemName.ToLower() = LoginUserName.ToLower() Then
                 Return True
             End If
         Next
@@ -1325,7 +1327,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
 
         ''执行删除动作
         For Each itemName In Me.GetServerAllLoginUserName()
-            If itemName.ToLower() = LoginUserName Then
+            If itemName.ToLower() = LoginUserName.ToLower() Then
                 Return False
             End If
         Next
@@ -1372,14 +1374,14 @@ SqlServerName, DatabaseName, UserName, UserPassword)
         End If
 
         For Each itemName In Me.GetDatabaseInUserName(DataBaseName)
-            If itemName.ToLower() = DataBaseInUserName Then
+            If itemName.ToLower() = DataBaseInUserName.ToLower() Then
                 Return True
             End If
         Next
 
         Me.ExecuteNonQuery("use [" & DataBaseName.Replace("]", "]]") & "]" & vbCrLf & "exec sp_adduser '" & QuoteLiteral(LoginUserName) & "','" & QuoteLiteral(DataBaseInUserName) & "'", False)  ''''指定数据库内<内的命令操作范围,区分userName不建立链接,dbo是内置在数据库内的数据库用户
         For Each itemName In Me.GetDatabaseInUserName(DataBaseName)
-            If itemName.ToLower() = DataBaseInUserName Then
+            If itemName.ToLower() = DataBaseInUserName.ToLower() Then
                 Return True
             End If
         Next
@@ -1399,14 +1401,14 @@ SqlServerName, DatabaseName, UserName, UserPassword)
         End If
 
         For Each itemName In Me.GetDatabaseInUserName(DataBaseName)
-            If itemName.ToLower() = DataBaseInUserName Then
+            If itemName.ToLower() = DataBaseInUserName.ToLower() Then
                 Return True
             End If
         Next
 
         Me.ExecuteNonQuery("use [" & DataBaseName.Replace("]", "]]") & "]" & vbCrLf & "exec sp_adduser @loginame=N'" & QuoteLiteral(DataBaseInUserName) & "'", False)  ''''指定数据库内<内的命令操作范围,区分userName不建立链接,dbo是内置在数据库内的数据库用户
         For Each itemName In Me.GetDatabaseInUserName(DataBaseName)
-            If itemName.ToLower() = DataBaseInUserName Then
+            If itemName.ToLower() = DataBaseInUserName.ToLower() Then
                 Return True
             End If
         Next
@@ -1486,8 +1488,8 @@ SqlServerName, DatabaseName, UserName, UserPassword)
         Me.ExecuteNonQuery(String.Format("use [{0}]" & vbCrLf & "CREATE USER {1}  with Password='{2}'" & vbCrLf,
                                           DataBaseName.Replace("]", "]]"), QuoteName(DatabaseInIsolatedUserName), QuoteLiteral(SqlLoginPassowrd)), False)
 
-        For Each itemName In Me.GetServerAllLoginUserName()
-            If itemName.ToLower() = DatabaseInIsolatedUserName Then
+        For Each itemName In Me.GetDatabaseIn_Isolated_UserName(DataBaseName)
+            If itemName.ToLower() = DatabaseInIsolatedUserName.ToLower() Then
                 Return True
             End If
         Next
@@ -1605,14 +1607,14 @@ SqlServerName, DatabaseName, UserName, UserPassword)
     ''' <remarks></remarks>
     Public Function DeleteColumn(TableName As String, ColumnName As String) As Boolean
         ''判断列是否有约束,要先删除约束之后才能删除列,删除约束才能正常删除列
-        Dim ColumnCs As String = ExecuteScalar("select object_name(cdefault) from sys.columns where object_id=object_id('" & QuoteLiteral(TableName) & "')", "", False).ToString()
+        Dim ColumnCs As String = ExecuteScalar("select name from sys.columns where object_id=object_id('" & QuoteLiteral(TableName) & "') and name='" & QuoteLiteral(ColumnName) & "'", "", False).ToString()
         If String.IsNullOrEmpty(ColumnCs) = True Then
             Return False
         Else
-            If IsDataExists("select object_name(cdefault) from sys.columns where object_id=object_id('" & QuoteLiteral(TableName) & "') and name='" & QuoteLiteral(ColumnName) & "'", False) = True Then
+            If IsDataExists("select object_name(default_object_id) from sys.columns where object_id=object_id('" & QuoteLiteral(TableName) & "') and name='" & QuoteLiteral(ColumnName) & "' and default_object_id<>0", False) = True Then
                 ''列有约束,并且删除的列,有约束
                 ''alter table tableName drop constraint 约束名
-                Dim Constraintname As String = ExecuteScalar("select object_name(cdefault) from sys.columns where object_id=object_id('" & QuoteLiteral(TableName) & "') and name='" & QuoteLiteral(ColumnName) & "'", "", False).ToString()
+                Dim Constraintname As String = ExecuteScalar("select object_name(default_object_id) from sys.columns where object_id=object_id('" & QuoteLiteral(TableName) & "') and name='" & QuoteLiteral(ColumnName) & "'", "", False).ToString()
                 Dim sqlcommandd As String = "alter table " & QuoteName(TableName) & " drop constraint " & QuoteName(Constraintname)
 
                 sqlcommandd += (vbCrLf + "alter table " & QuoteName(TableName) & " drop column " & QuoteName(ColumnName))
@@ -1645,12 +1647,13 @@ SqlServerName, DatabaseName, UserName, UserPassword)
     Public Function IsTableExists(TableName As String) As Boolean
 
         Dim sqlcomd = "select * from [sys].[tables] where name='" & QuoteLiteral(TableName) & "'"
-        Dim reader = ExecuteReader(sqlcomd, False)
-        If (IsNothing(reader) = False) And (reader.HasRows) Then
-            Return True
-        Else
-            Return False
-        End If
+        Using reader = ExecuteReader(sqlcomd, False)
+            If (IsNothing(reader) = False) And (reader.HasRows) Then
+                Return True
+            Else
+                Return False
+            End If
+        End Using
     End Function
 
     ''' <summary>
@@ -1723,7 +1726,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
             Return True
         End If
 
-        Dim sqlcomd As String = "use master" & vbCrLf & databasename & ""
+        Dim sqlcomd As String = "use master" & vbCrLf
         sqlcomd += "exec sp_detach_db '" + QuoteLiteral(databasename) + "'" + vbCrLf
         Me.ExecuteNonQuery(sqlcomd, True)
         If Me.DatabaseIsExists(databasename) = False Then
@@ -1743,7 +1746,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
     ''' <remarks></remarks>
     Public Function Database_AttachDatavase(databasename As String, MDF_fielname As String) As Boolean
         Dim sqlcomd = ""
-        sqlcomd += ("create database " + QuoteName(databasename) + " on" + " (filename='" + QuoteLiteral(MDF_fielname) + "',as primary )")
+        sqlcomd += ("create database " + QuoteName(databasename) + " on" + " (filename='" + QuoteLiteral(MDF_fielname) + "') for attach")
         Me.ExecuteNonQuery(sqlcomd, True)
         Console.WriteLine(sqlcomd)
         If (DatabaseIsExists(databasename) = True) Then
@@ -1774,7 +1777,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
             Return True
         Else
             Dim sqlcomd = ""
-            sqlcomd += ("create database " + QuoteName(databasename) + " on" + " (filename='" + QuoteLiteral(MDF_fielname) + "',filename='" + QuoteLiteral(log_fielname) + "' for ATTACH )")
+            sqlcomd += ("create database " + QuoteName(databasename) + " on" + " (filename='" + QuoteLiteral(MDF_fielname) + "'),(filename='" + QuoteLiteral(log_fielname) + "') for ATTACH")
             Me.ExecuteNonQuery(sqlcomd, True)
             Console.WriteLine(sqlcomd)
             If (DatabaseIsExists(databasename) = True) Then
@@ -1849,7 +1852,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
     ''' <returns>默认的登录用户名是SqlServerLoginName_sa,如果没有设置Sql Server使用 Windows身份验证模式才有的用户名, 使用sql身份验证模式就没有这个登录用户名,返回空</returns>
     ''' <remarks></remarks>
     Public Function GetSqlServerCurrentLoginUserName() As String
-        Return ExecuteScalar("SELECT CURRENT_USER", "", False)
+        Return ExecuteScalar("SELECT SUSER_SNAME()", "", False)
     End Function
 
 #End Region
