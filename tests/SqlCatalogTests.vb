@@ -81,6 +81,8 @@ Public Class SqlCatalogTests
         Sql.SetLoginUserPassword(Login, "second")
         Assert.True(New F_Sql(SqlServer, "master", Login, "second").SqlIsConn())
         Assert.False(New F_Sql(SqlServer, "master", Login, "first").SqlIsConn())
+        Assert.True(Sql.DeleteLoginUser(Login))
+        Assert.False(Sql.GetLoginUserIsExist(Login))
     End Sub
 
     <Fact>

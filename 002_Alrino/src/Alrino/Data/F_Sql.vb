@@ -1322,7 +1322,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
             Return False
         End If
 
-        Dim sqlcomd = "" & QuoteLiteral(LoginUserName) & "drop login " & QuoteName(LoginUserName) & " "
+        Dim sqlcomd = "" & "drop login " & QuoteName(LoginUserName) & " "
         Me.ExecuteNonQuery(sqlcomd, True)  '登录用户名只能主数据库sql服务器进行操作
 
         ''执行删除动作
@@ -1726,7 +1726,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
             Return True
         End If
 
-        Dim sqlcomd As String = "use master" & vbCrLf
+        Dim sqlcomd As String = "use master" & vbCrLf & ""
         sqlcomd += "exec sp_detach_db '" + QuoteLiteral(databasename) + "'" + vbCrLf
         Me.ExecuteNonQuery(sqlcomd, True)
         If Me.DatabaseIsExists(databasename) = False Then
