@@ -1622,7 +1622,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
                     Return False
                 End If
             Else
-                ''列有约束,但不是删除的列,有约束
+                ''删除的列没有约束
                 ''直接删除列
                 Dim sqlcommand = "alter table " & QuoteName(TableName) & " drop column " & QuoteName(ColumnName)
                 If ExecuteNonQuery(sqlcommand) = 0 Then
