@@ -100,13 +100,13 @@ Public Class Serialization
         End Function
     End Class
 
+    Private Shared ReadOnly IgnoreSerializers As New Dictionary(Of String, XmlSerializer)
     ''' <summary>
     ''' Xml序列化，忽略指定的元素
     ''' </summary>
     ''' <param name="VObject">要序列化的对象</param>
     ''' <param name="Vlist">要忽略的元素名称</param>
     ''' <returns>转换后的字符串</returns>
-    Private Shared ReadOnly IgnoreSerializers As New Dictionary(Of String, XmlSerializer)
     Public Shared Function XmlSerialization(VObject As Object, Vlist As List(Of String)) As String
         ' Ignore overrides apply to members of VObject's own type only; members with the same name
         ' on nested types are still written.
