@@ -8,9 +8,7 @@ Imports DevExpress.Xpo
 Public Class PagedDataSourceTests
     <Fact>
     Public Sub ButtonsMoveAndClampThePageKeptInACookie()
-        ' What the host sets up for a site in its folder, on a first visit with no page cookie yet.
-        AppDomain.CurrentDomain.SetData(".appPath", AppDomain.CurrentDomain.BaseDirectory)
-        AppDomain.CurrentDomain.SetData(".appVPath", "/")
+        ' A first visit, with no page cookie yet.
         Dim Context As New HttpContext(New Hosting.SimpleWorkerRequest("list.aspx", "", New StringWriter()))
         ' The host pushes the page as the request's current handler; Mono keeps that call internal.
         GetType(HttpContext).GetMethod("PushHandler", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Context, {New Page()})

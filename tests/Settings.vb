@@ -1,3 +1,5 @@
+<Assembly: TestFramework("SiteHostedTestFramework", "Tests")>
+
 ''' <summary>Reads the ports of 001_ASP/site.conf, the settings the start command and tests/run use.</summary>
 Public Module Settings
     ''' <summary>The site's folder, 001_ASP, found above the test assembly.</summary>
@@ -22,3 +24,18 @@ Public Module Settings
         End Get
     End Property
 End Module
+
+''' <summary>
+''' Runs the tests as the host runs the site in its folder, so that a request made in a test reads its
+''' web.config. Set before any test, since Mono keeps the configuration of its first read; Mono keeps
+''' its hosted flag's name internal.
+''' </summary>
+Public Class SiteHostedTestFramework
+    Inherits Sdk.XunitTestFramework
+    Public Sub New(MessageSink As Abstractions.IMessageSink)
+        MyBase.New(MessageSink)
+        AppDomain.CurrentDomain.SetData(".appPath", Path.Combine(SiteDir, "src") & Path.DirectorySeparatorChar)
+        AppDomain.CurrentDomain.SetData(".appVPath", "/")
+        AppDomain.CurrentDomain.SetData(CStr(GetType(Web.Hosting.ApplicationHost).GetField("MonoHostedDataKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)), "yes")
+    End Sub
+End Class
