@@ -1,16 +1,16 @@
 <Assembly: TestFramework("SiteHostedTestFramework", "Tests")>
 
-''' <summary>Reads the ports of 001_ASP/site.conf, the settings the start command and tests/run use.</summary>
+''' <summary>Reads the ports of ASP/site.conf, the settings the start command and tests/run use.</summary>
 Public Module Settings
-    ''' <summary>The site's folder, 001_ASP, found above the test assembly.</summary>
+    ''' <summary>The site's folder, ASP, found above the test assembly.</summary>
     Public ReadOnly SiteDir As String = FindSiteDir()
 
     Private Function FindSiteDir() As String
         Dim Folder As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        While Not File.Exists(Path.Combine(Folder.FullName, "001_ASP", "site.conf"))
+        While Not File.Exists(Path.Combine(Folder.FullName, "ASP", "site.conf"))
             Folder = Folder.Parent
         End While
-        Return Path.Combine(Folder.FullName, "001_ASP")
+        Return Path.Combine(Folder.FullName, "ASP")
     End Function
 
     Public Function Setting(Name As String) As String

@@ -4,8 +4,8 @@ Imports System.Text.RegularExpressions
 Imports System.Xml
 
 ''' <summary>
-''' The site's jobs through the running site (bash 001_ASP/start) on 127.0.0.1:SITE_PORT of
-''' 001_ASP/site.conf (Settings.Setting); password and title from 001_ASP/src/web.config. Each test
+''' The site's jobs through the running site (bash ASP/start) on 127.0.0.1:SITE_PORT of
+''' ASP/site.conf (Settings.Setting); password and title from ASP/src/web.config. Each test
 ''' has its own cookies, so its own session.
 ''' </summary>
 Public Class SiteTests
