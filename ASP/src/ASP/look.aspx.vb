@@ -25,7 +25,7 @@ Public Class look_aspx
             ' This is the same resource string as the AppRelativeVirtualPath above, so the page's
             ' own file is the first dependency.
             dependencies(0) = LocalizedText.GetString(10182)
-            ' Same resource string as the MasterPageFile at 504, so edits to the master page are
+            ' Same resource string as the MasterPageFile in __BuildControlTree, so edits to the master page are
             ' tracked as a dependency of this page.
             dependencies(1) = LocalizedText.GetString(5560)
             dependencies(2) = LocalizedText.GetString(8136)
@@ -49,7 +49,7 @@ Public Class look_aspx
     Private Sub __BuildControlContent1(ByVal __ctrl As Control)
         Dim parser As IParserAccessor = __ctrl
         ' Takes 1333 characters starting at offset 29569 of the page string resource. 29569 + 1333
-        ' = 30902, which is where the slice at 480 begins, so the two blocks are adjacent and
+        ' = 30902, which is where the slice in __BuildControlContent2 begins, so the two blocks are adjacent and
         ' resizing one shifts the other.
         parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(29569, 1333, True))
     End Sub
@@ -68,7 +68,7 @@ Public Class look_aspx
         ctrl.ApplyStyleSheetSkin(Me)
         ctrl.ApplyStyleSheetThemeInternal()
         ctrl.ID = LocalizedText.GetString(10282)
-        ' The start box opens at midnight. The end box at 79 carries a time of day, and DateTime
+        ' The start box opens at midnight. The end box, ASPxDateEdit2, carries a time of day, and DateTime
         ' edit format keeps the time part in both, so a range can start or end within a day.
         ctrl.Date = New DateTime(2020, 6, 2, 0, 0, 0, 0)
         ctrl.EditFormat = DevExpress.Web.EditFormat.DateTime
@@ -209,7 +209,7 @@ Public Class look_aspx
 
     <DebuggerNonUserCode()>
     Private Sub __BuildControl__control14(ByVal __ctrl As DevExpress.Web.ASPxGridViewBehaviorSettings)
-        ' Row focus is what makes the FocusedGroupRow style at 334 take effect.
+        ' Row focus is what makes the FocusedGroupRow style of __BuildControl__control21 take effect.
         __ctrl.AllowFocusedRow = True
     End Sub
 
@@ -451,9 +451,9 @@ Public Class look_aspx
     End Sub
 
     ''' <summary>
-    ''' The colour and class assignments below are followed by the per-style calls from 435. Those
+    ''' The colour and class assignments below are followed by the per-style calls after them. Those
     ''' calls run later and overwrite any value they set again. Summary gets an empty builder, so it
-    ''' keeps the values from 420 and 427.
+    ''' keeps the values set for it above.
     ''' </summary>
     <DebuggerNonUserCode()>
     Private Sub __BuildControl__control45(ByVal __ctrl As DevExpress.Web.GridViewPagerStyles)
@@ -524,7 +524,7 @@ Public Class look_aspx
     Private Sub __BuildControlContent2(ByVal __ctrl As Control)
         Dim parser As IParserAccessor = __ctrl
         ' A 463-character slice starting at 30902. The False flag marks it as possibly non-ASCII,
-        ' unlike the slice at 41.
+        ' unlike the slice in __BuildControlContent1.
         parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(30902, 463, False))
         Dim dateEditFrom As DevExpress.Web.ASPxDateEdit = __BuildControlASPxDateEdit1()
         parser.AddParsedSubObject(dateEditFrom)
@@ -566,7 +566,7 @@ Public Class look_aspx
     Protected Overrides Sub FrameworkInitialize()
         MyBase.FrameworkInitialize()
         ' The string resource pointer must be set before the control tree is built, because the
-        ' resource-based literals at 41 and 480 read their text as slices of that shared resource.
+        ' resource-based literals of __BuildControlContent1 and 2 read their text as slices of that shared resource.
         Me.SetStringResourcePointer(__stringResource, 0)
         __BuildControlTree(Me)
         Me.AddWrappedFileDependencies(__fileDependencies)
