@@ -2,19 +2,19 @@ Namespace ASP
     Public Class login_aspx
         Inherits Global.Login
 
-        Private Shared initialized As Boolean
-        Private Shared stringResource As Object
-        Private Shared fileDependencies As Object
+        Private Shared __initialized As Boolean
+        Private Shared __stringResource As Object
+        Private Shared __fileDependencies As Object
 
         Public Sub New()
             Me.AppRelativeVirtualPath = ""
-            If Not initialized Then
-                stringResource = Me.ReadStringResource()
+            If Not __initialized Then
+                __stringResource = Me.ReadStringResource()
                 Dim dependencies(1) As String
                 dependencies(0) = ""
                 dependencies(1) = ""
-                fileDependencies = GetWrappedFileDependencies(dependencies)
-                initialized = True
+                __fileDependencies = GetWrappedFileDependencies(dependencies)
+                __initialized = True
             End If
         End Sub
 
@@ -112,9 +112,9 @@ Namespace ASP
 
         Protected Overrides Sub FrameworkInitialize()
             MyBase.FrameworkInitialize()
-            Me.SetStringResourcePointer(stringResource, 0)
+            Me.SetStringResourcePointer(__stringResource, 0)
             BuildControlTree(Me)
-            AddWrappedFileDependencies(fileDependencies)
+            AddWrappedFileDependencies(__fileDependencies)
             Request.ValidateInput()
         End Sub
 
