@@ -14,10 +14,10 @@ Public Class SerializationTests
 
     <Fact>
     Public Sub JsonRoundTrip()
-        Dim Text As String = Serialization.JsionSerialization(Sample)
-        Dim Back = CType(Serialization.JsionDeSerialization(Text, GetType(Person)), Person)
+        Dim Text As String = Serialization.JsonSerialization(Sample)
+        Dim Back = CType(Serialization.JsonDeSerialization(Text, GetType(Person)), Person)
         Assert.Equal({Sample.Name, CStr(Sample.Age)}, {Back.Name, CStr(Back.Age)})
-        Assert.Throws(Of NullReferenceException)(Function() Serialization.JsionSerialization(Nothing))
+        Assert.Throws(Of NullReferenceException)(Function() Serialization.JsonSerialization(Nothing))
     End Sub
 
     <Fact>

@@ -26,8 +26,8 @@ Public Module Program
             Sql.ExecuteNonQuery("drop table ExampleVisits")
         End Try
 
-        Dim Json As String = Serialization.JsionSerialization(New Visit With {.Page = "main.aspx", .Count = 7})
-        Dim Back = CType(Serialization.JsionDeSerialization(Json, GetType(Visit)), Visit)
+        Dim Json As String = Serialization.JsonSerialization(New Visit With {.Page = "main.aspx", .Count = 7})
+        Dim Back = CType(Serialization.JsonDeSerialization(Json, GetType(Visit)), Visit)
         Console.WriteLine("json {0} -> {1} visited {2} times", Json, Back.Page, Back.Count)
 
         For Each Place In {"Chicago, US", "Paris"}

@@ -17,7 +17,7 @@ Public Class Serialization
     ''' <summary>
     ''' Json序列化
     ''' </summary>
-    Public Shared Function JsionSerialization(VObject As Object) As String
+    Public Shared Function JsonSerialization(VObject As Object) As String
         ' The runtime type of VObject drives the contract, so a Nothing argument throws before
         ' anything is written.
         Dim object_serialization As New System.Runtime.Serialization.Json.DataContractJsonSerializer(VObject.GetType())
@@ -30,18 +30,18 @@ Public Class Serialization
         ' stream gives indexes 0 to 119.
         Dim array_serialization As Byte() = New Byte(stream_serialization.Length - 1) {}
         stream_serialization.Read(array_serialization, 0, stream_serialization.Length)
-        JsionSerialization = Encoding.UTF8.GetString(array_serialization)
+        JsonSerialization = Encoding.UTF8.GetString(array_serialization)
         stream_serialization.Close()
     End Function
     ''' <summary>
     ''' Json反序列化
     ''' </summary>
-    Public Shared Function JsionDeSerialization(Context As String, VObject As Type) As Object
-        JsionDeSerialization = Nothing
+    Public Shared Function JsonDeSerialization(Context As String, VObject As Type) As Object
+        JsonDeSerialization = Nothing
         Dim object_serialization As New DataContractJsonSerializer(VObject)
         Dim stream_serialization As New MemoryStream()
         Dim byteDeserialization() As Byte
-        ' UTF-8 here matches the encoding JsionSerialization used to produce the text.
+        ' UTF-8 here matches the encoding JsonSerialization used to produce the text.
         byteDeserialization = Encoding.UTF8.GetBytes(Context)
         stream_serialization.Write(byteDeserialization, 0, byteDeserialization.Length)
         ' Rewind after writing so ReadObject starts at the first byte.
@@ -54,9 +54,9 @@ Public Class Serialization
     ''' 二进制序列化
     ''' </summary>
     Public Shared Function BinarySerialization(Vobject As Object) As String
-        Dim XmlObjectSerializer As New BinaryFormatter()
+        Dim BinaryObjectSerializer As New BinaryFormatter()
         Dim stream As New MemoryStream()
-        XmlObjectSerializer.Serialize(stream, Vobject)
+        BinaryObjectSerializer.Serialize(stream, Vobject)
         stream.Position = 0
         Dim array_serialization As Byte() = New Byte(stream.Length - 1) {}
         stream.Read(array_serialization, 0, stream.Length)
@@ -69,16 +69,16 @@ Public Class Serialization
     ''' </summary>
     Public Shared Function BinaryDeSerialization(VContent As String) As Object
         BinaryDeSerialization = Nothing
-        Dim XmlObjectDeSerializer As New BinaryFormatter()
-        XmlObjectDeSerializer.AssemblyFormat = System.Runtime.Serialization.Formatters.FormatterAssemblyStyle.Full
-        XmlObjectDeSerializer.FilterLevel = System.Runtime.Serialization.Formatters.TypeFilterLevel.Full
+        Dim BinaryObjectDeSerializer As New BinaryFormatter()
+        BinaryObjectDeSerializer.AssemblyFormat = System.Runtime.Serialization.Formatters.FormatterAssemblyStyle.Full
+        BinaryObjectDeSerializer.FilterLevel = System.Runtime.Serialization.Formatters.TypeFilterLevel.Full
         ' The binder decides which type each stored name becomes; see UBinder.
-        XmlObjectDeSerializer.Binder = New UBinder()
+        BinaryObjectDeSerializer.Binder = New UBinder()
         Dim stream As New MemoryStream()
         Dim array_serialization As Byte() = System.Convert.FromBase64String(VContent)
         stream.Write(array_serialization, 0, array_serialization.Length)
         stream.Position = 0
-        Dim obj = XmlObjectDeSerializer.Deserialize(stream)
+        Dim obj = BinaryObjectDeSerializer.Deserialize(stream)
         Return obj
     End Function
     ''' <summary>
@@ -88,15 +88,15 @@ Public Class Serialization
     Public Class UBinder
         Inherits SerializationBinder
         Public Overrides Function BindToType(assemblyName As String, typeName As String) As Type
-            Dim StrType As Type
+            Dim BoundType As Type
             Dim CurrentAssembly = System.Reflection.Assembly.GetExecutingAssembly()
-            StrType = CurrentAssembly.[GetType](typeName)
+            BoundType = CurrentAssembly.[GetType](typeName)
             ' Throwing here stops deserialization at the first name not found in this assembly
             ' instead of letting another lookup run.
-            If StrType Is Nothing Then
+            If BoundType Is Nothing Then
                 Throw New SerializationException("Type '" & typeName & "' is not supported for deserialization.")
             End If
-            Return StrType
+            Return BoundType
         End Function
     End Class
 
