@@ -48,8 +48,8 @@ Public Class F_Sql
     Public Sub New(ConnectionString As String)
 
         Default_ConnectionString = ConnectionString
-        Dim SqlBuider = New SqlConnectionStringBuilder(ConnectionString)
-        Default_DatabaseName = SqlBuider.InitialCatalog
+        Dim SqlBuilder = New SqlConnectionStringBuilder(ConnectionString)
+        Default_DatabaseName = SqlBuilder.InitialCatalog
 
     End Sub
     ''' <summary>
@@ -66,8 +66,8 @@ Public Class F_Sql
 "Data Source={0}; Initial Catalog={1}; User ID={2}; Password={3};",
 SqlServerName, DatabaseName, UserName, UserPassword)
 
-        Dim SqlBuider = New SqlConnectionStringBuilder(Default_ConnectionString)
-        Default_DatabaseName = SqlBuider.InitialCatalog
+        Dim SqlBuilder = New SqlConnectionStringBuilder(Default_ConnectionString)
+        Default_DatabaseName = SqlBuilder.InitialCatalog
 
     End Sub
 
@@ -176,7 +176,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
 
                 SqlTrans.Commit()
                 Sqlconn.Close()
-                Return 1
+                Return True
 
             Catch ex As Exception
                 Try
@@ -192,7 +192,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
                 End Try
 
                 Console.WriteLine("执行sql事务错误: " & ex.Message)
-                Return 0
+                Return False
             End Try
 
         End Using
@@ -222,12 +222,8 @@ SqlServerName, DatabaseName, UserName, UserPassword)
     Public Function ExecuteReader_Table(sqlcomd As String, Optional IsMasterConn As Boolean = False) As DataTable
         Dim sqlis As New SqlDataAdapter(sqlcomd, Me.GetConnection(IsMasterConn))
         Dim table As New DataTable
-        Try
-            sqlis.Fill(table)
-            Return table
-        Catch ex As Exception
-            Throw
-        End Try
+        sqlis.Fill(table)
+        Return table
     End Function
 
     ''' <summary>
@@ -240,12 +236,8 @@ SqlServerName, DatabaseName, UserName, UserPassword)
     Public Function ExecuteReader_DataSet(sqlcomd As String, Optional IsMasterConn As Boolean = False) As DataSet
         Dim sqlis As New SqlDataAdapter(sqlcomd, Me.GetConnection(IsMasterConn))
         Dim MyDataSet As New DataSet()
-        Try
-            sqlis.Fill(MyDataSet)
-            Return MyDataSet
-        Catch ex As Exception
-            Throw
-        End Try
+        sqlis.Fill(MyDataSet)
+        Return MyDataSet
     End Function
 
     ''' <summary>
@@ -394,7 +386,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
         Using conn_sql As New SqlConnection(Default_ConnectionString)
             Dim Sqlada As New SqlDataAdapter
             Sqlada.SelectCommand = New SqlCommand(sqlcmd, conn_sql)
-            Dim Builer As New SqlCommandBuilder(Sqlada)
+            Dim Builder As New SqlCommandBuilder(Sqlada)
             Dim i As Integer = Sqlada.Update(nowdatatable)
             Return i
         End Using
@@ -572,7 +564,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
             End If
         Next
         Try
-            Dim rowint = ExecuteNonQuery(Sql, True)
+            ExecuteNonQuery(Sql, True)
             Return True
         Catch ex As Exception
             Return False
@@ -600,7 +592,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
             End If
         Next
         Try
-            Dim rowint = ExecuteNonQuery(Sql, True)
+            ExecuteNonQuery(Sql, True)
             Return True
         Catch ex As Exception
             Return False
@@ -709,7 +701,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
         Next
 
         Try
-            Dim rowint = ExecuteNonQuery(Sql, True)
+            ExecuteNonQuery(Sql, True)
             Return True
         Catch ex As Exception
             Return False
@@ -760,7 +752,7 @@ SqlServerName, DatabaseName, UserName, UserPassword)
         Next
 
         Try
-            Dim rowint = ExecuteNonQuery(Sql, True)
+            ExecuteNonQuery(Sql, True)
             Return True
         Catch ex As Exception
             Return False
@@ -1245,7 +1237,6 @@ SqlServerName, DatabaseName, UserName, UserPassword)
     ''' <returns>true,false</returns>
     ''' <remarks></remarks>
     Public Function GetLoginUserIsExist(IsLoginUserName As String) As Boolean
-        Dim ListLoginUserName As New List(Of String)
         Dim table As DataTable = Me.GetServerAllLoginUser()
         For i = 0 To table.Rows.Count - 1
             If (table.Rows(i)("name").ToString().ToLower() = IsLoginUserName.ToLower()) Then
@@ -1466,8 +1457,6 @@ SqlServerName, DatabaseName, UserName, UserPassword)
             DataBaseName = Me.Default_DatabaseName
         End If
 
-        Dim ListDatabaseIn_Isolated_UserName As New List(Of String)
-
         Me.ExecuteNonQuery(String.Format("use [{0}]" & vbCrLf & "CREATE USER {1}  FOR LOGIN {2}" & vbCrLf,
                                           DataBaseName.Replace("]", "]]"), QuoteName(DatabaseInIsolatedUserName), QuoteName(SqlLoginUserNmae)), False)
     End Sub
@@ -1615,10 +1604,10 @@ SqlServerName, DatabaseName, UserName, UserPassword)
                 ''列有约束,并且删除的列,有约束
                 ''alter table tableName drop constraint 约束名
                 Dim Constraintname As String = ExecuteScalar("select object_name(default_object_id) from sys.columns where object_id=object_id('" & QuoteLiteral(TableName) & "') and name='" & QuoteLiteral(ColumnName) & "'", "", False).ToString()
-                Dim sqlcommandd As String = "alter table " & QuoteName(TableName) & " drop constraint " & QuoteName(Constraintname)
+                Dim sqlcomd As String = "alter table " & QuoteName(TableName) & " drop constraint " & QuoteName(Constraintname)
 
-                sqlcommandd += (vbCrLf + "alter table " & QuoteName(TableName) & " drop column " & QuoteName(ColumnName))
-                If ExecuteNonQuery_Tr(sqlcommandd) = False Then
+                sqlcomd += (vbCrLf + "alter table " & QuoteName(TableName) & " drop column " & QuoteName(ColumnName))
+                If ExecuteNonQuery_Tr(sqlcomd) = False Then
                     Return False
                 End If
             Else
@@ -1680,8 +1669,8 @@ SqlServerName, DatabaseName, UserName, UserPassword)
     ''' <remarks></remarks>
     Public Function IsDataExists(SqlSelectString As String, Optional IsMasterConn As Boolean = False) As Boolean
         Dim sqlcomd = "if exists(" & SqlSelectString & ") select 1 else select 0"
-        Dim IsYeesNo As Integer = ExecuteScalar(sqlcomd, "", IsMasterConn)
-        If (IsYeesNo > 0) Then
+        Dim IsYesNo As Integer = ExecuteScalar(sqlcomd, "", IsMasterConn)
+        If (IsYesNo > 0) Then
             Return True
         Else
             Return False
