@@ -27,12 +27,12 @@ Public Class WebConfig
     Public Shared Function GetDevSqlConnString() As String
         ' Placeholders {0} to {3} take data source, catalog, user and password, in that order,
         ' from the main connection string.
-        Dim dic As String = "" &
+        Dim ConnFormat As String = "" &
             "XpoProvider=MSSqlServer;" _
             & "Provider = SQLNCLI11;" _
             & "Data Source = {0}; Initial Catalog = {1};User Id= {2};Password={3};"
         Dim Conn As New System.Data.SqlClient.SqlConnectionStringBuilder(GetConfig("ConnectionString"))
-        Dim ConnectionString = String.Format(dic, Conn.DataSource, Conn.InitialCatalog, Conn.UserID, Conn.Password)
+        Dim ConnectionString = String.Format(ConnFormat, Conn.DataSource, Conn.InitialCatalog, Conn.UserID, Conn.Password)
         Return ConnectionString
     End Function
     ''' <summary>

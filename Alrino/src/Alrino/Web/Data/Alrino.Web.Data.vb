@@ -1,5 +1,5 @@
 Imports System.Web
-Imports devexpress.Xpo
+Imports DevExpress.Xpo
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.SessionState
@@ -16,7 +16,7 @@ Public Class PagedDataSource_
     Private Vlabe_pageinfo As Label
     Private Vrepeater As Repeater
     Private _mastercontrol As Control
-    Private seission As SessionState.HttpSessionState
+    Private session As SessionState.HttpSessionState
     Private button_class As String
     Private VSavePagerInfoCookName As String
     Private VDataSource As New SqlDataSource()
